@@ -21,7 +21,7 @@ Module General
 
     Private Declare Unicode Function SHLoadIndirectString Lib "shlwapi.dll" (ByVal pszSource As String, ByVal pszOutBuf As Text.StringBuilder, ByVal cchOutBuf As Integer, ByVal ppvReserved As IntPtr) As Integer
 
-    Sub New()
+    Sub New()                                   '//Fills g_nvcEnv once, with the variables that are set
         For Each strName As String In {"TEMP", "LOCALAPPDATA", "APPDATA", "USERPROFILE", "PUBLIC", "CommonProgramFiles(x86)", "CommonProgramFiles", "ProgramFiles(x86)", "ProgramFiles", "ProgramData", "ALLUSERSPROFILE", "SystemRoot", "windir", "SystemDrive"}
             If Len(Environ(strName)) > 0 Then g_nvcEnv.Add(strName, Environ(strName))       '//An empty value would replace every "\"
         Next
