@@ -126,10 +126,10 @@ Public Class Output
     Public Shared Function Save(strFilename As String) As Boolean
 
         Try
-            Dim fsScan As New FileStream(strFilename, FileMode.Create)
-            ' WriteTo copies the whole buffer whatever the position.
-            msScan.WriteTo(fsScan)
-            fsScan.Close()
+            Using fsScan As New FileStream(strFilename, FileMode.Create)
+                ' WriteTo copies the whole buffer whatever the position.
+                msScan.WriteTo(fsScan)
+            End Using
             Return True
 
         Catch ex As Exception

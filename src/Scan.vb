@@ -114,8 +114,10 @@ Module Scan
                         Case "info"
                             If Len(vaValue) > 0 Then
                                 vaValue = ExpandPaths(CStr(vaValue))
-                                ' A path that cannot be read leaves oFileInfo and oVersionInfo as
-                                ' they were. The L0 handler is restored right after.
+                                ' A path that cannot be read or does not exist leaves oVersionInfo
+                                ' empty, so no data of an earlier file is reported. The L0 handler
+                                ' is restored right after.
+                                oFileInfo = Nothing : oVersionInfo = Nothing
                                 On Error Resume Next
                                 oFileInfo = My.Computer.FileSystem.GetFileInfo(CStr(vaValue))         '//Get FileInfo
                                 If Not IsNothing(oFileInfo) Then

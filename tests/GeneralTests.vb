@@ -37,6 +37,11 @@ Public Class GeneralTests
             Dim strReport As String = ScanNode("<node><objectid reg=""UninstallString"" type=""info""/><filesize reg=""*FileSize""/></node>", oKey)
             Assert.Contains("<objectid>" & strTool & "</objectid>", strReport)
             Assert.Contains("<filesize>4</filesize>", strReport)
+            '//A missing file after one with version info keeps none of its data
+            oKey.SetValue("Missing", IO.Path.Combine(IO.Path.GetDirectoryName(strTool), "gone.exe").Replace("/", "\"))
+            oKey.SetValue("DisplayIcon", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ScanCircle.exe"))
+            strReport = ScanNode("<node><a reg=""DisplayIcon"" type=""info""/><b reg=""Missing"" type=""info""/><product reg=""*ProductName""/></node>", oKey)
+            Assert.DoesNotContain("<product>", strReport)
         End Using
     End Sub
 
