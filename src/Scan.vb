@@ -25,7 +25,7 @@ Module Scan
         Dim intWidth, intType As Integer
         Dim vaValue As Object
         Dim bInverse As Boolean
-        Dim strVersionInfo(3) As String, strOldValue As String
+        Dim astrHashCheck(3) As String, strOldValue As String
         Dim oXmlReader As Xml.XmlReader
         Dim bNodeOpen As Boolean
         Dim oFileInfo As IO.FileInfo = Nothing
@@ -238,15 +238,15 @@ Module Scan
                 ' "b", followed by an item with hash -2, output HashString("a;b").
                 If intWidth > 0 Then                                    '//Hash check values
                     For intType = 1 To intWidth
-                        If IsNothing(strVersionInfo(intType)) Then
-                            strVersionInfo(intType) = strValue
+                        If IsNothing(astrHashCheck(intType)) Then
+                            astrHashCheck(intType) = strValue
                         Else
-                            strVersionInfo(intType) &= (";" & strValue)
+                            astrHashCheck(intType) &= (";" & strValue)
                         End If
                     Next
                 ElseIf intWidth < 0 Then
-                    strValue = HashString(strVersionInfo(-intWidth))             '//Use hash check value as output
-                    strVersionInfo(-intWidth) = Nothing
+                    strValue = HashString(astrHashCheck(-intWidth))             '//Use hash check value as output
+                    astrHashCheck(-intWidth) = Nothing
                 End If
                 ' For "productinfo" and "updateinfo", strOldValue carries over between items, so a
                 ' value equal to the previous output ends this item's output, including any
