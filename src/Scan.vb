@@ -276,7 +276,7 @@ L2:
     ''' </summary>
     Public Function GetFileObject(ByVal strCommand As String, Optional ByVal strExe As String = Nothing, Optional ByVal bExePath As Boolean = False) As String
         Dim strFilePath As String
-        Dim result As System.Text.RegularExpressions.Match
+        Dim oMatch As System.Text.RegularExpressions.Match
 
         If Len(strExe) > 0 And bExePath Then
             strFilePath = strExe                            '//Executeable already known
@@ -311,9 +311,9 @@ L2:
             ' syswow64 folder. Group 4 is the text after the program and any /x or -x switches:
             ' "rundll32.exe shell32.dll,Entry" gives "shell32.dll,Entry", which is parsed for a
             ' .dll path.
-            result = System.Text.RegularExpressions.Regex.Match(strCommand, "(rundll|rundll32|regsvr32)(\.exe)?[ ,""]*([/-]+[^ ,""]*)*[ ,""]+(.*)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-            If result.Success Then
-                strFilePath = ParseCommandLine(result.Groups.Item(4).Value, "dll")          '//Justify path if calling a DLL file
+            oMatch = System.Text.RegularExpressions.Regex.Match(strCommand, "(rundll|rundll32|regsvr32)(\.exe)?[ ,""]*([/-]+[^ ,""]*)*[ ,""]+(.*)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            If oMatch.Success Then
+                strFilePath = ParseCommandLine(oMatch.Groups.Item(4).Value, "dll")          '//Justify path if calling a DLL file
             End If
         End If
 
@@ -330,7 +330,7 @@ L2:
         Dim intZero As Integer = 0
         Dim intLen, intOn, intOff, intQuote As Integer
         Dim bValid As Boolean
-        Dim strResult As System.Text.RegularExpressions.Match
+        Dim oMatch As System.Text.RegularExpressions.Match
 
         If strCommand.Contains("\SystemRoot\") Then
             strCommand = strCommand.Replace("\SystemRoot\", "%SystemRoot%\")          '//Substitute SystemRoot in old style command path for expansion
@@ -342,8 +342,8 @@ L2:
         intLen = Len(strCommand)
         ' Drops a leading ~, #, \??\ or \\?\ after an optional opening quote, keeping the quote so
         ' the quoted case below still applies.
-        strResult = System.Text.RegularExpressions.Regex.Match(strCommand, "^("")?(~|#|\\\?\?\\|\\\\\?\\)?(.*)$")
-        strCommand = CStr(strResult.Groups.Item(1).Value & strResult.Groups.Item(3).Value)           '//Remove shell prefix
+        oMatch = System.Text.RegularExpressions.Regex.Match(strCommand, "^("")?(~|#|\\\?\?\\|\\\\\?\\)?(.*)$")
+        strCommand = CStr(oMatch.Groups.Item(1).Value & oMatch.Groups.Item(3).Value)           '//Remove shell prefix
 
         '# Find end of executeable path
 
@@ -361,11 +361,11 @@ L2:
             bValid = ValidObjectPath(strCommand, intOn, intOff, strExtension, strPath)
         End If
         If Not bValid Then
-            strResult = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, intOn), "\." & strExtension & "[ ,""]?", System.Text.RegularExpressions.RegexOptions.IgnoreCase)        '//Find extension
-            If strResult.Success Then
+            oMatch = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, intOn), "\." & strExtension & "[ ,""]?", System.Text.RegularExpressions.RegexOptions.IgnoreCase)        '//Find extension
+            If oMatch.Success Then
                 ' Example: in "C:\Prog\app.exe -x" the match index is 11, so intOff is 1+11+3+1 =
                 ' 16 and the path is the first 15 characters.
-                intOff = (intOn + strResult.Index + Len(strExtension) + 1)                  '//Extension assumed before first space or double quote
+                intOff = (intOn + oMatch.Index + Len(strExtension) + 1)                  '//Extension assumed before first space or double quote
                 bValid = ValidObjectPath(strCommand, intOn, intOff, strExtension, strPath)
             End If
         End If
@@ -376,16 +376,16 @@ L2:
             intOff = intOn
             Do While Not bValid And intOff < intLen
                 bValid = True
-                strResult = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, (intOff + 1)), "[ ,""]")      '//Assume end of object path if space or quote character found
-                If strResult.Success Then
-                    intOff += (strResult.Index + 1)
+                oMatch = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, (intOff + 1)), "[ ,""]")      '//Assume end of object path if space or quote character found
+                If oMatch.Success Then
+                    intOff += (oMatch.Index + 1)
                     If Mid(strCommand, intOff, 1) <> """" Then
-                        strResult = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, (intOff + 1)), "[^:/<>*?|""]*?\\")              '//Slash character found
-                        If strResult.Success And strResult.Index = 0 Then
+                        oMatch = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, (intOff + 1)), "[^:/<>*?|""]*?\\")              '//Slash character found
+                        If oMatch.Success And oMatch.Index = 0 Then
                             ' A delimiter is part of the path when the text up to the next "\" is
                             ' an existing directory. In "C:\Program Files\a.exe" the space after
                             ' "Program" is skipped because "C:\Program Files\" exists.
-                            bValid = (Not My.Computer.FileSystem.DirectoryExists(Mid(strCommand, intOn, intOff + strResult.Length)))         '//Valid path if file object doesnot exist
+                            bValid = (Not My.Computer.FileSystem.DirectoryExists(Mid(strCommand, intOn, intOff + oMatch.Length)))         '//Valid path if file object doesnot exist
                         End If
                     End If
                 Else
@@ -401,9 +401,9 @@ L2:
                 ' the whole line.
                 intQuote = InStrRev(strCommand, ".", , CompareMethod.Text)
                 If intQuote > intOn Then
-                    strResult = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, intQuote), "[ ,""]")
-                    If strResult.Success Then
-                        intOff = (intQuote + strResult.Index)
+                    oMatch = System.Text.RegularExpressions.Regex.Match(Mid(strCommand, intQuote), "[ ,""]")
+                    If oMatch.Success Then
+                        intOff = (intQuote + oMatch.Index)
                         strPath = Mid(strCommand, intOn, intOff - intOn)
                     End If
                 End If
@@ -472,18 +472,18 @@ L2:
     End Function
 
     Public Function ExpandPaths(ByVal strCommand As String) As String
-        Dim aFileNames As Text.RegularExpressions.Match
+        Dim oMatch As Text.RegularExpressions.Match
         Dim oFileInfo As IO.FileInfo
 
         If IsNothing(strCommand) Then Return Nothing
         strCommand = Environment.ExpandEnvironmentVariables(strCommand)
         Try
             '# Substitute short filenames returned by Visual Basic by FileInfo.Name (Win32_ShortcutFile class only?)
-            aFileNames = Text.RegularExpressions.Regex.Match(strCommand, "([A-Z]:[^ ]*~[0-9](\.[^\\ ,""]+)?)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-            Do While aFileNames.Success
-                oFileInfo = My.Computer.FileSystem.GetFileInfo(aFileNames.Value)
-                strCommand = Replace(strCommand, aFileNames.Value, oFileInfo.FullName)          '//Replace file name by long name version
-                aFileNames = aFileNames.NextMatch
+            oMatch = Text.RegularExpressions.Regex.Match(strCommand, "([A-Z]:[^ ]*~[0-9](\.[^\\ ,""]+)?)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            Do While oMatch.Success
+                oFileInfo = My.Computer.FileSystem.GetFileInfo(oMatch.Value)
+                strCommand = Replace(strCommand, oMatch.Value, oFileInfo.FullName)          '//Replace file name by long name version
+                oMatch = oMatch.NextMatch
             Loop
         Catch ex As Exception
             HandleError("Failed to expand file path", ex, "", "", False)
