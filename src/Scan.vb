@@ -67,7 +67,7 @@ Module Scan
             ' non-Nothing value wins, and later ones are not read. Each is "key" or "key:name",
             ' optionally prefixed "!" to invert a 0/1 result.
             For Each strKey As String In strValue.Split("/"c)            '//Process source locations until a valid value is found
-                aKeys = CType(strKey.Split(":"c), String())              '//Get key value(s)
+                aKeys = strKey.Split(":"c)              '//Get key value(s)
                 If aKeys.Length > 2 Then
                     HandleError("Invalid key parts: " & strKey, Nothing, "", "", False)
                 End If
@@ -327,7 +327,6 @@ L2:
     ''' </summary>
     Private Function ParseCommandLine(ByVal strCommand As String, Optional ByVal strExtension As String = "exe") As String
         Dim strPath As String = ""
-        Dim intZero As Integer = 0
         Dim intLen, intOn, intOff, intQuote As Integer
         Dim bValid As Boolean
         Dim oMatch As System.Text.RegularExpressions.Match
@@ -343,12 +342,12 @@ L2:
         ' Drops a leading ~, #, \??\ or \\?\ after an optional opening quote, keeping the quote so
         ' the quoted case below still applies.
         oMatch = System.Text.RegularExpressions.Regex.Match(strCommand, "^("")?(~|#|\\\?\?\\|\\\\\?\\)?(.*)$")
-        strCommand = CStr(oMatch.Groups.Item(1).Value & oMatch.Groups.Item(3).Value)           '//Remove shell prefix
+        strCommand = oMatch.Groups.Item(1).Value & oMatch.Groups.Item(3).Value           '//Remove shell prefix
 
         '# Find end of executeable path
 
         bValid = False
-        intOn = intZero + 1
+        intOn = 1
         intOff = intLen + 1                                         '//Default intOff value off at end of line
         If Mid(strCommand, intOn, 1) = """" Then                    '//Double quote at start means path has been quoted
             intOn += 1
